@@ -287,9 +287,7 @@ Public Class FormMain
             CurrentPumpData.ID3 = data(2)
         ElseIf Not ModbusRead2(7, 1007, 3, data) Then 'Supervisor registers: 7-9
             GoTo fail
-        End If
-
-        If (data(0) = Asc("S") And data(1) = Asc("V") And data(2) = Asc("R")) Then
+        ElseIf (data(0) = Asc("S") And data(1) = Asc("V") And data(2) = Asc("R")) Then
             CurrentPumpData.ID1 = data(0)
             CurrentPumpData.ID2 = data(1)
             CurrentPumpData.ID3 = data(2)

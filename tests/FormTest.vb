@@ -25,12 +25,16 @@ Public MustInherit Class FormTest
         CurrentPumpData = Nothing
         MainForm = New FormMain()
         MainForm.Show()
-        Dim octets = address.Split("."c)
-        MainForm.IPbyte3.Value = octets(0)
-        MainForm.IPbyte2.Value = octets(1)
-        MainForm.IPbyte1.Value = octets(2)
-        MainForm.IPbyte0.Value = octets(3)
+        Type(address, MainForm.IPbyte3, MainForm.IPbyte2, MainForm.IPbyte1, MainForm.IPbyte0)
         Pump(100)
+    End Sub
+
+    ''' <summary>Types an address's octets into four fields, first octet first.</summary>
+    Protected Shared Sub Type(address As String, ParamArray fields As NumericUpDown())
+        Dim octets = address.Split("."c)
+        For i = 0 To 3
+            fields(i).Value = octets(i)
+        Next
     End Sub
 
     ''' <summary>Starts a stand-in, presses Connect and lets Timer3 poll it.</summary>

@@ -37,10 +37,7 @@ Public Class JobTests
     Public Sub SetIpAddressOfSupervisor()
         Connect("127.0.0.13", "SVR")
         Dim portMaskGateway = Enumerable.Range(&HE, 9).Select(Function(register) StandIn.Registers(register)).ToList()
-        MainForm.NewIPbyte3.Value = 10
-        MainForm.NewIPbyte2.Value = 1
-        MainForm.NewIPbyte1.Value = 20
-        MainForm.NewIPbyte0.Value = 200
+        Type("10.1.20.200", MainForm.NewIPbyte3, MainForm.NewIPbyte2, MainForm.NewIPbyte1, MainForm.NewIPbyte0)
 
         Press(MainForm.setIPbtn)
 
@@ -58,10 +55,7 @@ Public Class JobTests
         Assert.Equal("ACS Module Connected", MainForm.ModuleType.Text)
         Assert.True(CurrentPumpData.PumpDataValid)
         Assert.Equal(502, CurrentPumpData.Port)
-        MainForm.NewIPbyte3.Value = 10
-        MainForm.NewIPbyte2.Value = 1
-        MainForm.NewIPbyte1.Value = 20
-        MainForm.NewIPbyte0.Value = 200
+        Type("10.1.20.200", MainForm.NewIPbyte3, MainForm.NewIPbyte2, MainForm.NewIPbyte1, MainForm.NewIPbyte0)
 
         Press(MainForm.setIPbtn)
 

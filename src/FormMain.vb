@@ -396,10 +396,13 @@ fail: ' record that a read failed and update online status
         If Pinger.Status = IPStatus.Success Then
             ' The request is synchronous (async = False), so Send returns only after the reply
             ' arrives.
+            ' A failed request, such as a closed port 9080, leaves responseText Nothing.
+            On Error Resume Next
             Call xmlhttp.Open("GET", Accessurl, False)
             responseData = xmlhttp.Send
             responseText = xmlhttp.responseText
-            If responseText.StartsWith("IR") Then
+            On Error GoTo 0
+            If responseText IsNot Nothing AndAlso responseText.StartsWith("IR") Then
                 'Connection success: enable pump timer and display information  
                 Timer3.Enabled = True
                 ' The node is kept as hex text, for example "IR0A*" becomes "0A". Trim removes I,

@@ -53,6 +53,10 @@ Public Class CheckTests
 
         Assert.Equal("ACS/Supervisor not detected", Messages.Single())
         Assert.False(MainForm.Timer3.Enabled)
+
+        Press(MainForm.Connect) 'nothing answers on port 9080 now
+        Assert.Equal("ACS/Supervisor not detected", Messages.Single())
+        Assert.Equal(Cursors.Default, MainForm.Cursor)
     End Sub
 
     <Fact>

@@ -624,7 +624,13 @@ skip:
                 ' the GET /TLcomm handshake.
                 If (fullLine = "TL5 Compiled Code") Then 'start TL5 code with a connection to HT op
                     TL5flag = True
-                    MakeTCPconnectionFileUpload()
+                    Try
+                        MakeTCPconnectionFileUpload()
+                    Catch ex As Exception
+                        MsgBox("Connection to " & CurrentPumpData.IPaddress & " failed")
+                        objReader.Close()
+                        Exit Sub
+                    End Try
                     'Send Connection command
                     buffer = System.Text.Encoding.ASCII.GetBytes("GET /TLcomm" + vbCrLf + vbCrLf + vbCrLf)
                     FileStream.Write(buffer, 0, buffer.Length)
@@ -660,7 +666,13 @@ skip:
                 ElseIf (fullLine.StartsWith("FIRMWARE")) Then 'Skip sending the header line
                     GoTo nextLine
                 Else
+                    ' A line with no known prefix ends the upload: nothing more is sent, CS included.
                     MsgBox("File format error")
+                    objReader.Close()
+                    FileStream.Close()
+                    tcpConTLS.Close()
+                    FileSendProgress.Value = 0
+                    Exit Sub
                 End If
 
                 'load data string

@@ -69,10 +69,21 @@ Public Class CheckTests
         File.WriteAllLines(path, {"01:0000", "TL5 Compiled Code"})
         MainForm.FileName.Text = path
         Press(MainForm.SendFileBtn)
-        File.Delete(path)
 
         Assert.Equal("Wrong file type! Expecting .CO5", Messages.Single())
         Assert.DoesNotContain(StandIn.Printed, Function(line) line.StartsWith("upload"))
+
+        File.WriteAllLines(path, {"TL5 Compiled Code", "01:0000", "99:1234", "06:FFFF"})
+        Press(MainForm.SendFileBtn)
+        Pump(300)
+        Assert.Equal("File format error", Messages.Single())
+        Assert.Equal({"@01CZ000058*"}, StandIn.UploadLines)
+        Assert.Equal(1, StandIn.OpenConnections)
+
+        StandIn.Stop() 'the upload port refuses before a poll finds the module gone
+        Press(MainForm.SendFileBtn)
+        File.Delete(path)
+        Assert.Equal("Connection to 127.0.0.23 failed", Messages.Single())
     End Sub
 
     <Fact>

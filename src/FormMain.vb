@@ -26,7 +26,7 @@ Public Class FormMain
     ''' Each Close has its own Try, so one that throws (for example on a connection never opened)
     ''' does not skip the others.
     ''' </summary>
-    Private Sub FormSetIP_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub FormMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         Try
             tcpCon.Close()

@@ -172,7 +172,7 @@ Public Class FormMain
     ' Modbus Read Function - TCP
     Public Function ModbusRead2(ByVal TransID As UInt16, ByVal Address As UInt16, ByVal NumWords As UInt16, ByVal Words As Integer()) As Boolean
 
-        Dim counter As Object
+        Dim counter As Integer
 
         ' Every early exit returns the default False, so callers treat offline, timeout and a bad
         ' reply the same way.
@@ -483,9 +483,9 @@ skip:
         If NewNodeVal.Value < 16 Then
             ' Sends the node as exactly two hex digits. For example, 10 becomes "0A" and 200
             ' becomes "C8". The 0–255 range of NewNodeVal keeps it to two digits.
-            NewID = "0" + CType(Hex(NewNodeVal.Value), String)
+            NewID = "0" + Hex(NewNodeVal.Value)
         Else
-            NewID = CType(Hex(NewNodeVal.Value), String)
+            NewID = Hex(NewNodeVal.Value)
         End If
 
         'Try to establish http connection
@@ -529,27 +529,27 @@ skip:
         ' Each octet is sent as four hex digits. For example, 192 becomes "00C0" and 5 becomes
         ' "0005". The 0–255 range keeps every octet to four digits.
         If NewIPbyte3.Value < 16 Then
-            NewIP3 = "000" + CType(Hex(NewIPbyte3.Value), String)
+            NewIP3 = "000" + Hex(NewIPbyte3.Value)
         Else
-            NewIP3 = "00" + CType(Hex(NewIPbyte3.Value), String)
+            NewIP3 = "00" + Hex(NewIPbyte3.Value)
         End If
 
         If NewIPbyte2.Value < 16 Then
-            NewIP2 = "000" + CType(Hex(NewIPbyte2.Value), String)
+            NewIP2 = "000" + Hex(NewIPbyte2.Value)
         Else
-            NewIP2 = "00" + CType(Hex(NewIPbyte2.Value), String)
+            NewIP2 = "00" + Hex(NewIPbyte2.Value)
         End If
 
         If NewIPbyte1.Value < 16 Then
-            NewIP1 = "000" + CType(Hex(NewIPbyte1.Value), String)
+            NewIP1 = "000" + Hex(NewIPbyte1.Value)
         Else
-            NewIP1 = "00" + CType(Hex(NewIPbyte1.Value), String)
+            NewIP1 = "00" + Hex(NewIPbyte1.Value)
         End If
 
         If NewIPbyte0.Value < 16 Then
-            NewIP0 = "000" + CType(Hex(NewIPbyte0.Value), String)
+            NewIP0 = "000" + Hex(NewIPbyte0.Value)
         Else
-            NewIP0 = "00" + CType(Hex(NewIPbyte0.Value), String)
+            NewIP0 = "00" + Hex(NewIPbyte0.Value)
         End If
 
         'Acs Module or supervisor module

@@ -19,7 +19,7 @@ Public Class FormMain
     Dim WasOnline As Boolean
 
     Private Sub FormMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
-        Me.Text = "ACS/Supervisor Network Config Tool - Version 1.06"
+        Me.Text = "ACS/Supervisor Network Config Tool - Version " & VbSwRev
     End Sub
 
     ''' <summary>

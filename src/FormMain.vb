@@ -583,8 +583,7 @@ skip:
         OpenFileDialog1.RestoreDirectory = False 'set to false, initial directory set above is overridden if this is true
 
         If OpenFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            Dim path = OpenFileDialog1.FileName
-            FileName.Text = path
+            FileName.Text = OpenFileDialog1.FileName
         End If
 
     End Sub
